@@ -90,7 +90,7 @@ Partial Public Class MED_Datalogger
         ' GetPortNames gives no fixed order, so the ports are sorted to keep the menu, and the
         ' saved index into it, stable between starts.
         Array.Sort(ports)
-        For Each New_Port In ports
+        For Each New_Port As String In ports
             ' Each port becomes a clickable item under the edit menu. OptionClick handles the
             ' selection.
             AddHandler PortWählenToolStripMenuItem.DropDownItems.Add(New_Port).Click, AddressOf OptionClick  'Eintrag des Ports als selectierbares Element unter dem Auble "Bearbeiten"

@@ -392,16 +392,7 @@ Partial Public Class MED_Datalogger
                 Label1.Update()
             End If
             Threading.Thread.Sleep(200)
-            ' mySerialPort must already exist with its port name set, since only the line settings
-            ' are made here.
-            mySerialPort.BaudRate = 115200
-            mySerialPort.Parity = IO.Ports.Parity.None
-            mySerialPort.StopBits = IO.Ports.StopBits.One
-            mySerialPort.DataBits = 8
-            mySerialPort.Handshake = IO.Ports.Handshake.None
-            ' A ReadLine that waits over 10 s throws. The catch block then reports no connection
-            ' and hides the label.
-            mySerialPort.ReadTimeout = 10000
+            PortEinstellen()
 
 
             Dim message As String = Nothing
@@ -465,5 +456,83 @@ Partial Public Class MED_Datalogger
         End If
 
 
+    End Sub
+
+    ''' <summary>
+    ''' Line settings for the tool's port. mySerialPort must already exist with its port name set,
+    ''' since only the line settings are made here.
+    ''' </summary>
+    Private Sub PortEinstellen()
+        mySerialPort.BaudRate = 115200
+        mySerialPort.Parity = IO.Ports.Parity.None
+        mySerialPort.StopBits = IO.Ports.StopBits.One
+        mySerialPort.DataBits = 8
+        mySerialPort.Handshake = IO.Ports.Handshake.None
+        ' A ReadLine that waits over 10 s throws. The catch block then reports no connection
+        ' and hides the label.
+        mySerialPort.ReadTimeout = 10000
+    End Sub
+
+    ''' <summary>
+    ''' Deletes the selected log on the tool; the database keeps it and notes when it was closed.
+    ''' With all = 1 the "close all" handler has already asked and activated the transfer.
+    ''' </summary>
+    Private Sub Button2_Click_1(sender As Object, e As EventArgs) Handles Button2.Click
+        If BackgroundWorker1.IsBusy <> True Then
+            If all = 0 AndAlso Not DateiSchließenBestätigt() Then Exit Sub
+            PortEinstellen()
+
+            Dim message As String = Nothing
+            Try
+                If mySerialPort.IsOpen = False Then
+                    mySerialPort.Open()
+                    Do Until message = "Ok"
+                        message = mySerialPort.ReadLine()
+                    Loop
+                End If
+                message = ""
+                mySerialPort.WriteLine("closeLog")
+                Do Until message = "Ok"
+                    message = mySerialPort.ReadLine()
+                Loop
+                message = ""
+                mySerialPort.WriteLine(ComboBox2.Text)
+                Do Until message = "Ok"
+                    message = mySerialPort.ReadLine()
+                Loop
+
+                Using cn As New SQLiteConnection("Data Source=medlog.sqlite;Version=3")
+                    cn.Open()
+                    Dim logID As Object = CreateCommand("SELECT logs.ID FROM logs JOIN tools ON logs.TID = tools.ID WHERE logs.Name = @p0 AND tools.Tool = @p1 ORDER BY logs.ID DESC", cn, ComboBox2.Text, ComboBox1.Text).ExecuteScalar()
+                    CreateCommand("UPDATE logs SET Geschlossen = @p0 WHERE ID = @p1", cn, DateTime.Now.ToString(), Convert.ToString(logID)).ExecuteNonQuery()
+                End Using
+
+                If DeutschToolStripMenuItem.Checked = True Then
+                    Label1.Text = "Datei geschlossen"
+                End If
+                If EnglischToolStripMenuItem.Checked = True Then
+                    Label1.Text = "File closed"
+                End If
+                Label1.Visible = True
+                Label1.Update()
+
+            Catch ex As Exception
+                If DeutschToolStripMenuItem.Checked = True Then
+                    MsgBox("Keine Verbindung möglich " & Err.Description)
+                End If
+                If EnglischToolStripMenuItem.Checked = True Then
+                    MsgBox("No connection. " & Err.Description)
+                End If
+                Label1.Visible = False
+            End Try
+
+        Else
+            If DeutschToolStripMenuItem.Checked = True Then
+                MsgBox("Funktion nicht möglich. Datentransfer aktiv. Mit Abbrechen Datentransfer beenden.")
+            End If
+            If EnglischToolStripMenuItem.Checked = True Then
+                MsgBox("Please cancel datatransfer before closing a file.")
+            End If
+        End If
     End Sub
 End Class

@@ -581,7 +581,37 @@ Partial Public Class MED_Datalogger
     End Sub
 
     Public Shared Sub changeLabelText(Label1 As Label, whateva As String)
+        Label1.Text = whateva
+    End Sub
 
+    ''' <summary>
+    ''' Refills the tool list from the tools table in ID order, as Form1_Load does, and keeps the
+    ''' tool that was selected.
+    ''' </summary>
+    Private Sub updateComboBox1()
+        Dim selected As String = ComboBox1.Text
+        Using conn As New SQLiteConnection("Data Source=medlog.sqlite;Version=3")
+            conn.Open()
+            Dim reader As SQLiteDataReader = New SQLiteCommand("SELECT * FROM tools order by ID", conn).ExecuteReader()
+            ComboBox1.Items.Clear()
+            While reader.Read = True
+                ComboBox1.Items.Add(reader("tool"))
+            End While
+        End Using
+        ComboBox1.Text = selected
+    End Sub
+
+    ''' <summary>
+    ''' Shows the selected tool and file again with what the database now holds.
+    ''' </summary>
+    Private Sub LoadData()
+        Dim tool As String = ComboBox1.Text
+        Dim file As String = ComboBox2.Text
+        Dim fileSelected As Boolean = ComboBox2.SelectedIndex <> -1
+        If ComboBox1.SelectedIndex <> -1 Then
+            RefreshBox(tool)
+            If fileSelected Then RefreshLog(file, tool)
+        End If
     End Sub
 
     Private Sub Button4_Click(sender As Object, e As System.EventArgs) Handles Button4.Click

@@ -539,6 +539,24 @@ Partial Public Class MED_Datalogger
 
         all = 1
 
+        If DateiSchließenBestätigt() Then
+            ' all stays 1 while Button2_Click_1 runs for each listed log and is reset to 0 once the
+            ' loop ends.
+            Dim counter As Integer = ComboBox2.Items.Count() 'Zähler einstellen
+            While counter > 0 ' loop
+                ComboBox2.SelectedIndex = (counter - 1)
+                Button2_Click_1(e, e)
+                counter = counter - 1
+            End While
+        End If
+        all = 0
+    End Sub
+
+    ''' <summary>
+    ''' Asks whether the log may be deleted from the tool and, on OK, asks to activate the data
+    ''' transfer. True when the user chose OK.
+    ''' </summary>
+    Private Function DateiSchließenBestätigt() As Boolean
         Dim response As MsgBoxResult = Nothing
         If DeutschToolStripMenuItem.Checked Then
 
@@ -570,18 +588,8 @@ Partial Public Class MED_Datalogger
 
 
         End If
-
-
-        ' all stays 1 while Button2_Click_1 runs for each listed log and is reset to 0 once the
-        ' loop ends.
-        Dim counter As Integer = ComboBox2.Items.Count() 'Zähler einstellen
-        While counter > 0 ' loop
-            ComboBox2.SelectedIndex = (counter - 1)
-            Button2_Click_1(e, e)
-            counter = counter - 1
-        End While
-        all = 0
-    End Sub
+        Return response = MsgBoxResult.Ok
+    End Function
 
 
     Private Sub AlleIncsvToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AlleIncsvToolStripMenuItem.Click
