@@ -260,12 +260,12 @@ Partial Public Class MED_Datalogger
                     End If
                     Dim sqlrequest8 As SQLiteCommand = CreateCommand(sqlrequest4, cn, logID)
                     Dim sqlresult6 As SQLiteDataReader = sqlrequest8.ExecuteReader()
+                    currentSet = "1"
                     While sqlresult6.Read()
                         Try
 
                             ' Resumes after the highest stored Lfd.Nr., e.g. 41 stored gives
-                            ' currentSet "42". If the log has no stored records, currentSet keeps
-                            ' the value it had before this log.
+                            ' currentSet "42". If the log has no stored records, it starts at 1.
                             currentSet = sqlresult6("Lfd.Nr.")
                         Catch ex As Exception
                             currentSet = "1"

@@ -56,6 +56,11 @@ Public MustInherit Class FormTest
         Return CType(GetType(MED_Datalogger).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Public).GetValue(Form), T)
     End Function
 
+    ''' <summary>The rows the grid shows, each as its cell values.</summary>
+    Friend Function GridRows() As String()
+        Return Form.TransparentDataGridView1.Rows.Cast(Of DataGridViewRow)().Select(Function(row) String.Join("|", row.Cells.Cast(Of DataGridViewCell)().Select(Function(cell) cell.Value))).ToArray()
+    End Function
+
     ''' <summary>Pumps the window's messages until the condition holds, at most the given seconds.</summary>
     Protected Shared Sub WaitFor(condition As Func(Of Boolean), Optional seconds As Integer = 60)
         Dim deadline = DateTime.Now.AddSeconds(seconds)
@@ -106,7 +111,7 @@ Public Class Dialogs
 
     Private Shared Function OpenDialog() As Form
         Try
-            For Each open As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            For Each open As Form In Application.OpenForms.Cast(Of Form).Reverse().ToArray()
                 If Not TypeOf open Is MED_Datalogger AndAlso open.Visible Then Return open
             Next
         Catch ex As InvalidOperationException
@@ -133,7 +138,12 @@ Public Class Dialogs
             SyncLock Seen
                 Seen.Add(Texts(dialog))
             End SyncLock
-            dialog.Invoke([step], dialog)
+            Try
+                dialog.Invoke([step], dialog)
+            Catch ex As Exception
+                Seen.Add("failed: " & ex.ToString())
+                Return
+            End Try
             While dialog.Visible AndAlso DateTime.Now < deadline
                 Thread.Sleep(50)
             End While
@@ -149,5 +159,88 @@ Public Class Dialogs
 
     Public Sub Dispose() Implements IDisposable.Dispose
         answering.Join(TimeSpan.FromSeconds(5))
+    End Sub
+End Class
+
+''' <summary>
+''' Tests that talk to the tool: the tool's stand-in (stubs/device/run) answers from a data folder on
+''' /dev/ttyS90, which is the port the program has saved.
+''' </summary>
+Public MustInherit Class ToolTest
+    Inherits FormTest
+
+    Protected Tool As Process
+    Protected ReadOnly ToolOutput As New Text.StringBuilder
+
+    Protected Function ToolFolder(serial As String) As String
+        Return Path.Combine(Folder, "tool", serial)
+    End Function
+
+    ''' <summary>A record line as the tool sends it: 24 fields, 26 with GPS for A/B tools.</summary>
+    Protected Shared Function Record(number As Integer, battery As Boolean) As String
+        Dim line = number & "," & (100 + number) & ",15.12.2026/10:" & (number Mod 60).ToString("00") & ":00,OK,R,50,48,Nm,0,90,50,45,55,Nm,User1,P1,95,1.2,125,50,40,35,100"
+        Return If(battery, line & ",48.1,11.5", line)
+    End Function
+
+    ''' <summary>Writes a log on the tool: its remark, then the records first to last.</summary>
+    Protected Sub WriteLog(serial As String, name As String, remark As String, first As Integer, last As Integer)
+        Directory.CreateDirectory(ToolFolder(serial))
+        Dim file = Path.Combine(ToolFolder(serial), name)
+        If Not IO.File.Exists(file) Then IO.File.WriteAllText(file, remark & vbLf)
+        For number = first To last
+            IO.File.AppendAllText(file, Record(number, "AB".Contains(serial(0))) & vbLf)
+        Next
+    End Sub
+
+    Protected Sub StartTool(serial As String)
+        Directory.CreateDirectory(ToolFolder(serial))
+        Dim start As New ProcessStartInfo("bash", """" & Path.Combine(RepoRoot, "stubs", "device", "run") & """ """ & ToolFolder(serial) & """") With {
+            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True}
+        Tool = Process.Start(start)
+        AddHandler Tool.OutputDataReceived, Sub(sender, e)
+                                                SyncLock ToolOutput
+                                                    ToolOutput.AppendLine(e.Data)
+                                                End SyncLock
+                                            End Sub
+        Tool.BeginOutputReadLine()
+        WaitFor(Function() IO.File.Exists("/dev/ttyS90"), 20)
+        Thread.Sleep(1000)
+        Dim ports = IO.Ports.SerialPort.GetPortNames()
+        Array.Sort(ports)
+        Settings.Com = Array.IndexOf(ports, "/dev/ttyS90")
+        Settings.Port = "/dev/ttyS90"
+    End Sub
+
+    ''' <summary>The user starts the data transfer on the tool: it sends "Ok".</summary>
+    Protected Sub Activate()
+        Tool.StandardInput.WriteLine()
+        Tool.StandardInput.Flush()
+    End Sub
+
+    ''' <summary>Clicks the button of the "activate data transfer" message, then starts the transfer on the tool.</summary>
+    Protected Function ClickAndActivate(buttonText As String) As Action(Of Form)
+        Return Sub(dialog)
+                   Dialogs.Click(buttonText)(dialog)
+                   ThreadPool.QueueUserWorkItem(Sub()
+                                                    Thread.Sleep(1000)
+                                                    Activate()
+                                                End Sub)
+               End Sub
+    End Function
+
+    ''' <summary>Daten laden, as the user runs it, until the transfer has ended.</summary>
+    Protected Sub Download()
+        Using New Dialogs(ClickAndActivate("OK"))
+            Form.Button3.PerformClick()
+            WaitFor(Function() Form.BackgroundWorker1.IsBusy)
+            WaitFor(Function() Not Form.BackgroundWorker1.IsBusy)
+        End Using
+    End Sub
+
+    Public Overrides Sub Dispose()
+        MyBase.Dispose()
+        Tool.StandardInput.Close()
+        Tool.WaitForExit(10000)
+        WaitFor(Function() Not IO.File.Exists("/dev/ttyS90"), 10)
     End Sub
 End Class

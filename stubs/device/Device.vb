@@ -22,7 +22,7 @@ Module Device
                 While Console.In.ReadLine() IsNot Nothing
                     Send("Ok")
                 End While
-                Environment.Exit(0)
+                Process.GetCurrentProcess().Kill()
             End Sub) With {.IsBackground = True}
         keys.Start()
         While True
