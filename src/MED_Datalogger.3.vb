@@ -21,8 +21,9 @@ Partial Public Class MED_Datalogger
                     iTmpWidth = Math.Floor(oColumn.Width / iTotalWidth * iTotalWidth * (e.MarginBounds.Width) / iTotalWidth)
                     iTmpWidth += 9
                     ' This is overwritten for every column, so the header row height comes from
-                    ' the last column measured.
-                    iHeaderHeight = CInt(e.Graphics.MeasureString(oColumn.HeaderText, oColumn.InheritedStyle.Font, iTmpWidth).Height) + 11
+                    ' the last column measured. The header cell's style gives the font and colour;
+                    ' under Mono a column's own inherited style has neither.
+                    iHeaderHeight = CInt(e.Graphics.MeasureString(oColumn.HeaderText, oColumn.HeaderCell.InheritedStyle.Font, iTmpWidth).Height) + 11
                     ' Entries are added in column order only on the first page. Later they are
                     ' read back by a running count of the columns actually drawn.
                     arrColumnLefts.Add(iLeftMargin)
@@ -135,7 +136,7 @@ Partial Public Class MED_Datalogger
                         If Not oColumn.Index = 20 And Not oColumn.Index = 21 And Not oColumn.Index = 22 And Not oColumn.Index = 23 Then
                             e.Graphics.FillRectangle(New SolidBrush(Drawing.Color.LightBlue), New Rectangle(CType(arrColumnLefts(iCount), Integer), iTopMargin, CType(arrColumnWidths(iCount), Integer), iHeaderHeight))
                             e.Graphics.DrawRectangle(Pens.Black, New Rectangle(CType(arrColumnLefts(iCount), Integer), iTopMargin, CType(arrColumnWidths(iCount), Integer), iHeaderHeight))
-                            e.Graphics.DrawString(oColumn.HeaderText, oHeaderFont1, New SolidBrush(oColumn.InheritedStyle.ForeColor), New RectangleF(CType(arrColumnLefts(iCount), Integer), iTopMargin, CType(arrColumnWidths(iCount), Integer), iHeaderHeight), strFormat)
+                            e.Graphics.DrawString(oColumn.HeaderText, oHeaderFont1, New SolidBrush(oColumn.HeaderCell.InheritedStyle.ForeColor), New RectangleF(CType(arrColumnLefts(iCount), Integer), iTopMargin, CType(arrColumnWidths(iCount), Integer), iHeaderHeight), strFormat)
                             iCount += 1
                         End If
                     Next

@@ -56,6 +56,12 @@ Public MustInherit Class FormTest
         Return CType(GetType(MED_Datalogger).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Public).GetValue(Form), T)
     End Function
 
+    ''' <summary>A record line as the tool sends it: 24 fields, 26 with GPS for A/B tools.</summary>
+    Protected Shared Function Record(number As Integer, battery As Boolean) As String
+        Dim line = number & "," & (100 + number) & ",15.12.2026/10:" & (number Mod 60).ToString("00") & ":00,OK,R,50,48,Nm,0,90,50,45,55,Nm,User1,P1,95,1.2,125,50,40,35,100"
+        Return If(battery, line & ",48.1,11.5", line)
+    End Function
+
     ''' <summary>The rows the grid shows, each as its cell values.</summary>
     Friend Function GridRows() As String()
         Return Form.TransparentDataGridView1.Rows.Cast(Of DataGridViewRow)().Select(Function(row) String.Join("|", row.Cells.Cast(Of DataGridViewCell)().Select(Function(cell) cell.Value))).ToArray()
@@ -90,6 +96,7 @@ Public Class Dialogs
 
     Public ReadOnly Seen As New List(Of String)
     Private ReadOnly answering As Thread
+    Private stopped As Boolean
 
     Public Sub New(ParamArray steps() As Action(Of Form))
         answering = New Thread(Sub() Answer(steps)) With {.IsBackground = True}
@@ -107,6 +114,15 @@ Public Class Dialogs
             If inner IsNot Nothing Then Return inner
         Next
         Return Nothing
+    End Function
+
+    ''' <summary>Picks the folder in a folder dialog, as the user does in its tree, and clicks OK.</summary>
+    Public Shared Function ChooseFolder(folder As String) As Action(Of Form)
+        Return Sub(dialog)
+                   Dim owner = dialog.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog)
+                   owner.GetType().GetField("selectedPath", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(owner, folder)
+                   Click("OK")(dialog)
+               End Sub
     End Function
 
     Private Shared Function OpenDialog() As Form
@@ -129,7 +145,7 @@ Public Class Dialogs
         For Each [step] In steps
             Dim dialog As Form = Nothing
             Dim deadline = DateTime.Now.AddSeconds(60)
-            While dialog Is Nothing AndAlso DateTime.Now < deadline
+            While dialog Is Nothing AndAlso DateTime.Now < deadline AndAlso Not stopped
                 Thread.Sleep(100)
                 dialog = OpenDialog()
             End While
@@ -157,8 +173,11 @@ Public Class Dialogs
         End Get
     End Property
 
+    ''' <summary>Waits a little for the steps left, then gives them up.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        answering.Join(TimeSpan.FromSeconds(5))
+        answering.Join(TimeSpan.FromSeconds(3))
+        stopped = True
+        answering.Join()
     End Sub
 End Class
 
@@ -174,12 +193,6 @@ Public MustInherit Class ToolTest
 
     Protected Function ToolFolder(serial As String) As String
         Return Path.Combine(Folder, "tool", serial)
-    End Function
-
-    ''' <summary>A record line as the tool sends it: 24 fields, 26 with GPS for A/B tools.</summary>
-    Protected Shared Function Record(number As Integer, battery As Boolean) As String
-        Dim line = number & "," & (100 + number) & ",15.12.2026/10:" & (number Mod 60).ToString("00") & ":00,OK,R,50,48,Nm,0,90,50,45,55,Nm,User1,P1,95,1.2,125,50,40,35,100"
-        Return If(battery, line & ",48.1,11.5", line)
     End Function
 
     ''' <summary>Writes a log on the tool: its remark, then the records first to last.</summary>
