@@ -18,7 +18,9 @@ Public MustInherit Class FormTest
     Protected Sub New()
         Directory.CreateDirectory(Folder)
         Environment.CurrentDirectory = Folder
-        Settings.Reset()
+        For Each setting As Configuration.SettingsProperty In Settings.Properties
+            Settings(setting.Name) = Convert.ChangeType(setting.DefaultValue, setting.PropertyType)
+        Next
     End Sub
 
     Friend Shared ReadOnly Property Settings As WindowsApplication1.My.MySettings
