@@ -314,6 +314,8 @@ Partial Public Class MED_Datalogger
         If BackgroundWorker1.IsBusy = False Then
 
             ' The grid is unbound so no records of the previous tool remain visible.
+            ' Mono keeps the column scrolled to and paints it after unbinding: the first cell scrolls back.
+            If TransparentDataGridView1.Rows.Count > 0 Then TransparentDataGridView1.CurrentCell = TransparentDataGridView1(0, 0)
             TransparentDataGridView1.DataSource = Nothing
             TransparentDataGridView1.Refresh()
 

@@ -12,6 +12,8 @@ Partial Public Class MED_Datalogger
     Private Sub RefreshBox(ByVal Name As String)
 
         'Daten neu aufbereiten
+        ' Mono keeps the column scrolled to and paints it after unbinding: the first cell scrolls back.
+        If TransparentDataGridView1.Rows.Count > 0 Then TransparentDataGridView1.CurrentCell = TransparentDataGridView1(0, 0)
         TransparentDataGridView1.DataSource = Nothing
         TransparentDataGridView1.Refresh()
 
@@ -439,6 +441,8 @@ Partial Public Class MED_Datalogger
             command7.ExecuteNonQuery()
 
             'Daten neu aufbereiten
+            ' Mono keeps the column scrolled to and paints it after unbinding: the first cell scrolls back.
+            If TransparentDataGridView1.Rows.Count > 0 Then TransparentDataGridView1.CurrentCell = TransparentDataGridView1(0, 0)
             TransparentDataGridView1.DataSource = Nothing
             TransparentDataGridView1.Refresh()
 

@@ -56,6 +56,25 @@ Public Class DataTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub ChoosingAnotherToolAfterScrollingSidewaysLeavesAGridThatPaints()
+        StartWithTools()
+        Choose("B200001", "LOG01.TXT")
+        Dim grid = Form.TransparentDataGridView1
+        Application.DoEvents()
+        Dim bar = CType(GetType(DataGridView).GetProperty("HorizontalScrollBar", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(grid), ScrollBar)
+        Dim scroll = GetType(ScrollBar).GetMethod("OnScroll", BindingFlags.NonPublic Or BindingFlags.Instance)
+        bar.Value = bar.Maximum - bar.LargeChange
+        scroll.Invoke(bar, {New ScrollEventArgs(ScrollEventType.ThumbPosition, bar.Value)})
+
+        Choose("M100001", "LOG02.TXT")
+
+        Using picture As New Bitmap(grid.Width, grid.Height)
+            grid.DrawToBitmap(picture, New Rectangle(Point.Empty, grid.Size))
+        End Using
+        Assert.Equal(2, grid.Rows.Count)
+    End Sub
+
     Private Shared Function TypeInForm2(text As String) As Action(Of Form)
         Return Sub(dialog)
                    CType(dialog, Form2).RichTextBox1.Text = text
