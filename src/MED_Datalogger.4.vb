@@ -372,13 +372,14 @@ Partial Public Class MED_Datalogger
 
     Private Sub UhrstellenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles UhrstellenToolStripMenuItem.Click
         If BackgroundWorker1.IsBusy <> True Then
-            ' Each field reads DateTime.Now separately.
-            Dim Tag As String = DateTime.Now.Day
-            Dim Monat As String = DateTime.Now.Month
-            Dim Jahr As String = DateTime.Now.Year
-            Dim Stunde As String = DateTime.Now.Hour
-            Dim Minute As String = DateTime.Now.Minute
-            Dim Sekunde As String = DateTime.Now.Second
+            ' All fields come from one reading of the clock.
+            Dim Jetzt As DateTime = DateTime.Now
+            Dim Tag As String = Jetzt.Day
+            Dim Monat As String = Jetzt.Month
+            Dim Jahr As String = Jetzt.Year
+            Dim Stunde As String = Jetzt.Hour
+            Dim Minute As String = Jetzt.Minute
+            Dim Sekunde As String = Jetzt.Second
             If DeutschToolStripMenuItem.Checked = True Then
                 MsgBox("Datentransfer am Gerät aktivieren!")
                 Label1.Text = "Uhr wird gestellt..."
@@ -406,10 +407,10 @@ Partial Public Class MED_Datalogger
                     Loop
                 End If
                 Threading.Thread.Sleep(1000)
+                ' Clearing message makes the loop below wait for the device's "Ok" to "Set Time".
+                message = ""
                 mySerialPort.WriteLine("Set Time")
 
-                ' If the port was opened just above, message already holds "Ok" and this loop
-                ' reads nothing.
                 Do Until message = "Ok"
                     message = mySerialPort.ReadLine()
                 Loop

@@ -166,6 +166,9 @@ Public Class ToolTests
         Assert.Equal("Uhr gestellt.", Form.Label1.Text)
         Dim today = DateTime.Now
         WaitFor(Function() ToolOutput.ToString().Contains("Time set: " & today.Day & "," & today.Month & "," & today.Year & ","), 5)
+        ' Each "Ok" of the tool has been read: none is left for the next command.
+        Threading.Thread.Sleep(500)
+        Assert.Equal(0, Field(Of IO.Ports.SerialPort)("mySerialPort").BytesToRead)
     End Sub
 
     Private Shared Function TypeAndClick(text As String, buttonText As String) As Action(Of Form)
