@@ -277,9 +277,9 @@ Partial Public Class MED_Datalogger
 
     Private Sub SoftwareAktualisierenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SoftwareAktualisierenToolStripMenuItem.Click
 
-        ' Refused while BackgroundWorker1 is busy, as for export. The password prompt and file
-        ' choice happen on the UI thread before the worker starts.
-        If Not BackgroundWorker1.IsBusy Then
+        ' Refused while BackgroundWorker1 is busy, as for export, or while an update still runs.
+        ' The password prompt and file choice happen on the UI thread before the worker starts.
+        If Not BackgroundWorker1.IsBusy And Not BackgroundWorker2.IsBusy Then
             If DeutschToolStripMenuItem.Checked Then
 
                 Dim input = InputBox("Bitte für das Update das Kennwort eingeben." & vbNewLine & "Achtung, Gerät startet nach dem Update neu.", "Kennwort eingeben")

@@ -195,11 +195,17 @@ Public Class ToolTests
         End Using
         Assert.False(Form.BackgroundWorker2.IsBusy)
 
-        Using New Dialogs(TypeAndClick("84908", "OK"), TypeAndClick(firmware, "Open"), ClickAndActivate("OK"))
+        Using answers As New Dialogs(TypeAndClick("84908", "OK"), TypeAndClick(firmware, "Open"), Dialogs.Click("OK"))
             Form.SoftwareAktualisierenToolStripMenuItem.PerformClick()
-            WaitFor(Function() Form.BackgroundWorker2.IsBusy)
-            WaitFor(Function() Not Form.BackgroundWorker2.IsBusy)
+            WaitFor(Function() answers.Done)
         End Using
+        ' A second click while the update waits for the tool is refused.
+        Using answers As New Dialogs(Dialogs.Click("OK"), Dialogs.Click("OK"))
+            Form.SoftwareAktualisierenToolStripMenuItem.PerformClick()
+            Assert.Contains(answers.Seen, Function(text) text.Contains("Funktion nicht möglich. Datentransfer aktiv."))
+        End Using
+        Activate()
+        WaitFor(Function() Not Form.BackgroundWorker2.IsBusy)
         Dim received = Path.Combine(Folder, "tool", "firmware.bin")
         WaitFor(Function() File.Exists(received) AndAlso New FileInfo(received).Length = bytes.Length, 10)
         Assert.Equal(bytes, File.ReadAllBytes(received))
