@@ -27,11 +27,13 @@ Partial Public Class MED_Datalogger
                     ' the last column measured. The header cell's style gives the font and colour;
                     ' under Mono a column's own inherited style has neither.
                     iHeaderHeight = CInt(e.Graphics.MeasureString(oColumn.HeaderText, oColumn.HeaderCell.InheritedStyle.Font, iTmpWidth).Height) + 11
-                    ' Entries are added in column order only on the first page. Later they are
-                    ' read back by a running count of the columns actually drawn.
-                    arrColumnLefts.Add(iLeftMargin)
-                    arrColumnWidths.Add(iTmpWidth)
-                    iLeftMargin += iTmpWidth
+                    ' Entries are added in column order only on the first page, for the columns
+                    ' actually drawn, and read back by a running count of those columns.
+                    If Not oColumn.Index = 20 And Not oColumn.Index = 21 And Not oColumn.Index = 22 And Not oColumn.Index = 23 Then
+                        arrColumnLefts.Add(iLeftMargin)
+                        arrColumnWidths.Add(iTmpWidth)
+                        iLeftMargin += iTmpWidth
+                    End If
 
                     Try
                         ' If the logo file is missing or unreadable, the exception is swallowed so
@@ -40,6 +42,7 @@ Partial Public Class MED_Datalogger
                         ' The logo is a fixed 152 by 37 box. The letterhead text below starts at
                         ' Left + 170 so it clears the logo.
                         e.Graphics.DrawImage(img, e.MarginBounds.Left, e.MarginBounds.Top - 5, 152, 37)
+                        img.Dispose()
                     Catch ex As Exception
 
                     End Try
@@ -156,15 +159,16 @@ Partial Public Class MED_Datalogger
                         If Integer.Parse(iRow) Mod 2 Then
                             e.Graphics.FillRectangle(New SolidBrush(Drawing.Color.LightGray), New Rectangle(CType(arrColumnLefts(iCount), Integer), iTopMargin, CType(arrColumnWidths(iCount), Integer), iCellHeight))
                         End If
-                        ' A cell whose Value is Nothing throws here, which stops the page.
-                        e.Graphics.DrawString(oCell.Value.ToString, oHeaderFont1, New SolidBrush(oCell.InheritedStyle.ForeColor), New RectangleF(CType(arrColumnLefts(iCount), Integer), iTopMargin, CType(arrColumnWidths(iCount), Integer), iCellHeight), strFormat)
+                        ' A cell whose Value is Nothing prints empty.
+                        e.Graphics.DrawString(Convert.ToString(oCell.Value), oHeaderFont1, New SolidBrush(oCell.InheritedStyle.ForeColor), New RectangleF(CType(arrColumnLefts(iCount), Integer), iTopMargin, CType(arrColumnWidths(iCount), Integer), iCellHeight), strFormat)
                         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(CType(arrColumnLefts(iCount), Integer), iTopMargin, CType(arrColumnWidths(iCount), Integer), iCellHeight))
                         iCount += 1
                     End If
                 Next
                 iRow += 1
-                ' An empty device number makes Chars(0) throw. That is caught below.
-                If ComboBox1.Text.Chars(0) = "B" Or ComboBox1.Text.Chars(0) = "A" Then iTopMargin -= 15 Else iTopMargin -= 25
+                ' The next row starts one cell height further down; the loop adds the header
+                ' height again.
+                iTopMargin += iCellHeight - iHeaderHeight
 
             End While
             If bMorePagesToPrint Then
