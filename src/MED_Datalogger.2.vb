@@ -14,7 +14,7 @@ Partial Public Class MED_Datalogger
         'Laden der Kopfdaten je nach Sprache:
         TransparentDataGridView1.Visible = False
         ' This keeps the picture 425 px left of the form's right edge at load time.
-        PictureBox1.Left = Me.Right - 425
+        PictureBox1.Left = Me.Width - 425
         ' Sprache 0 means German and 1 means English. Any other value leaves the designer texts in
         ' place and checks neither language item.
         If My.Settings.Sprache = 0 Then
@@ -485,10 +485,11 @@ Partial Public Class MED_Datalogger
             Try
                 TransparentDataGridView1.Visible = True
                 ' Fill runs inside the Try, so if the query fails the DataSource is not changed
-                ' and no message is shown.
+                ' and the error is shown.
                 da.Fill(ds)
                 TransparentDataGridView1.DataSource = ds
             Catch ar As Exception
+                MsgBox(ar.Message)
             End Try
             conn.Close()
         End If

@@ -639,9 +639,8 @@ Partial Public Class MED_Datalogger
         Next
 
         Try
-            ' With fewer than two ports this throws, and the saved selection and port are left
-            ' unchanged.
-            itemClicked = Me.PortWählenToolStripMenuItem.DropDownItems(1)
+            ' Without any port this throws, and the saved selection and port are left unchanged.
+            itemClicked = Me.PortWählenToolStripMenuItem.DropDownItems(0)
             itemClicked = Me.PortWählenToolStripMenuItem.DropDownItems(My.Settings.Com)
             itemClicked.CheckState = CheckState.Checked
             ' The port name is taken from My.Settings.Port, not from the item checked above.

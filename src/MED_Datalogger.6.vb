@@ -173,11 +173,13 @@ Partial Public Class MED_Datalogger
         SDA.SelectCommand.Parameters.AddWithValue("@lid", logid2)
         Dim dbDataSet2 As New DataTable
         Try
-            ' If Fill throws, the grid stays visible and keeps whatever DataSource it already had.
+            ' If Fill throws, the grid stays visible and keeps whatever DataSource it already had,
+            ' and the error is shown.
             TransparentDataGridView1.Visible = True
             SDA.Fill(dbDataSet2)
             TransparentDataGridView1.DataSource = dbDataSet2
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
         sql_con.Close()
 

@@ -438,6 +438,7 @@ Partial Public Class MED_Datalogger
                       End Sub)
 
         End While
+        udfile.Close()
         ' "Fertig" is written without a newline, and no reply is awaited.
         mySerialPort.Write("Fertig")
         If DeutschToolStripMenuItem.Checked Then

@@ -77,7 +77,7 @@ Partial Public Class MED_Datalogger
     Private Sub Form1_Resize(sender As Object, e As EventArgs) Handles Me.Resize
         ' The logo's left edge is set from the form's right edge minus 425 pixels on every resize,
         ' even while the logo is hidden.
-        PictureBox1.Left = Me.Right - 425
+        PictureBox1.Left = Me.Width - 425
 
         ' Below 1150 pixels of width the logo is hidden. For example, at 1100 it disappears, and
         ' at 1150 and above it is shown again.

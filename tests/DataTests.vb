@@ -248,7 +248,7 @@ Public Class DataTests
         Assert.False(Form.PictureBox1.Visible)
         Form.Width = 1200
         Assert.True(Form.PictureBox1.Visible)
-        Assert.Equal(Form.Right - 425, Form.PictureBox1.Left)
+        Assert.Equal(Form.Width - 425, Form.PictureBox1.Left)
     End Sub
 
     <Fact>
