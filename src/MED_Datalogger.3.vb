@@ -10,9 +10,9 @@ Partial Public Class MED_Datalogger
     ''' </summary>
     Private Sub PrintDocument1_PrintPage(sender As Object, e As PrintPageEventArgs) Handles PrintDocument1.PrintPage
         Try
-            ' Mono's printing places text in points but shapes in hundredths of an inch: in points
-            ' scaled by 0.72, both are in hundredths of an inch.
-            If Type.GetType("Mono.Runtime") IsNot Nothing Then e.Graphics.PageUnit = GraphicsUnit.Point : e.Graphics.ScaleTransform(0.72F, 0.72F)
+            ' Mono's printing places text in points but shapes in hundredths of an inch, and keeps
+            ' one Graphics for all pages: in points scaled by 0.72, both are in hundredths of an inch.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then e.Graphics.PageUnit = GraphicsUnit.Point : e.Graphics.Transform = New Drawing2D.Matrix(0.72F, 0, 0, 0.72F, 0, 0)
             Dim iLeftMargin As Integer = e.MarginBounds.Left
             Dim iTopMargin As Integer = e.MarginBounds.Top
             Dim bMorePagesToPrint As Boolean = False
