@@ -103,7 +103,6 @@ Partial Public Class MED_Datalogger
             ' it was saved, the lookup throws, the Catch skips it, no port is checked and the port
             ' name keeps its default.
             itemClicked = CType(PortWählenToolStripMenuItem.DropDownItems(My.Settings.Com), ToolStripMenuItem)
-            itemClicked = CType(PortWählenToolStripMenuItem.DropDownItems(My.Settings.Com), ToolStripMenuItem)
             itemClicked.CheckState = CheckState.Checked
             ' The port name comes from the separate Port setting, not from the text of the menu
             ' item checked above.
@@ -112,9 +111,6 @@ Partial Public Class MED_Datalogger
         End Try
 
         ''''''''''''Hier Prüfung der Tabellen sqlite medlog
-        Dim db As SQLiteConnection
-
-        db = New SQLiteConnection("medlog.sqlite")
         Dim conn As New SQLiteConnection("Data Source=medlog.sqlite;Version=3")
         conn.Open()
 
@@ -325,8 +321,6 @@ Partial Public Class MED_Datalogger
             ComboBox2.Items.Clear()
             Dim Text = ComboBox1.Text
 
-            Dim db As SQLiteConnection
-            db = New SQLiteConnection("medlog.sqlite")
             Dim conn As New SQLiteConnection("Data Source=medlog.sqlite;Version=3")
             conn.Open()
 
@@ -389,8 +383,6 @@ Partial Public Class MED_Datalogger
             RichTextBox2.Visible = True
             Dim Text = ComboBox1.Text
             Dim Text2 = ComboBox2.Text
-            Dim db As SQLiteConnection
-            db = New SQLiteConnection("medlog.sqlite")
             Dim conn As New SQLiteConnection("Data Source=medlog.sqlite;Version=3")
             conn.Open()
 

@@ -108,8 +108,6 @@ Partial Public Class MED_Datalogger
 
 
         'Schaun ob es das Tool schon gibt
-        Dim sqlThing As New SQLiteConnection("medlog.sqlite")
-
         Dim cn As New SQLiteConnection("Data Source=medlog.sqlite;Version=3")
         Dim query As String
         cn.Open()
@@ -549,12 +547,6 @@ Partial Public Class MED_Datalogger
         Me.Invoke(Sub() updateComboBox1())
 
         Me.Invoke(Sub() LoadData())
-
-        If DeutschToolStripMenuItem.Checked = True Then
-        End If
-        If EnglischToolStripMenuItem.Checked = True Then
-
-        End If
 
         Me.Invoke(Sub() Label1.Visible = False)
         Me.Invoke(Sub() Label4.Visible = False)

@@ -24,7 +24,6 @@ Partial Public Class MED_Datalogger
         ComboBox1.Text = Name
         ' The relative file name is resolved against the process working directory, not the
         ' executable's folder.
-        Dim connectionstring As New SQLite.SQLiteConnection("medlog.sqlite") 'Connectionstring
         Dim sql_con As SQLite.SQLiteConnection
         sql_con = New SQLite.SQLiteConnection("Data Source=medlog.sqlite;Version=3")
         sql_con.Open()
@@ -84,7 +83,6 @@ Partial Public Class MED_Datalogger
         Dim LogId As String
         LogId = Logname
         ComboBox2.Text = LogId
-        Dim connectionstring As New SQLite.SQLiteConnection("medlog.sqlite") 'Connectionstring
         Dim sql_con As SQLite.SQLiteConnection
         sql_con = New SQLite.SQLiteConnection("Data Source=medlog.sqlite;Version=3")
         sql_con.Open()
@@ -163,7 +161,6 @@ Partial Public Class MED_Datalogger
 
         End If
 
-        Dim cmd2 As New SQLite.SQLiteCommand(sql, sql_con)
         Dim SDA As New SQLite.SQLiteDataAdapter(sql, sql_con)
         ' All three parameters are bound because the sql text may be any of the queries above. If
         ' the tool name starts with none of M, V, B or A, sql is still the logs query using @name
@@ -193,7 +190,6 @@ Partial Public Class MED_Datalogger
 
         Else
 
-            Dim connectionstring As New SQLite.SQLiteConnection("medlog.sqlite") 'Connectionstring
             Dim sql_con As SQLite.SQLiteConnection
             sql_con = New SQLite.SQLiteConnection("Data Source=medlog.sqlite;Version=3")
             sql_con.Open()
@@ -239,8 +235,6 @@ Partial Public Class MED_Datalogger
             ' that.
             descForm.ShowDialog()
 
-            Dim newdescr As String = descForm.RichTextBox1.Text
-
             ' The update matches by tool name, so every tools row with that name gets the new
             ' description.
             sql = "UPDATE tools SET Bezeichnung = @descr WHERE Tool = @tool"
@@ -282,7 +276,6 @@ Partial Public Class MED_Datalogger
 
         Else
 
-            Dim connectionstring As New SQLite.SQLiteConnection("medlog.sqlite") 'Connectionstring
             Dim sql_con As SQLite.SQLiteConnection
             sql_con = New SQLite.SQLiteConnection("Data Source=medlog.sqlite;Version=3")
             sql_con.Open()
@@ -383,7 +376,6 @@ Partial Public Class MED_Datalogger
 
         If response = MsgBoxResult.Ok Then
 
-            Dim connectionstring As New SQLite.SQLiteConnection("medlog.sqlite") 'Connectionstring
             Dim sql_con As SQLite.SQLiteConnection
             sql_con = New SQLite.SQLiteConnection("Data Source=medlog.sqlite;Version=3")
             sql_con.Open()

@@ -59,11 +59,9 @@ Partial Public Class MED_Datalogger
         mySerialPort.PortName = itemClicked.Text
         itemClicked.CheckState = CheckState.Checked
 
-        Dim behandelteToolStripMenutItem As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
-
         ' Both the position in the port list and the port name are saved, so the choice survives a
         ' restart. IndexOf gives -1 if the sender is not one of the port menu's own entries.
-        My.Settings.Com = PortWählenToolStripMenuItem.DropDownItems.IndexOf(behandelteToolStripMenutItem)
+        My.Settings.Com = PortWählenToolStripMenuItem.DropDownItems.IndexOf(itemClicked)
         My.Settings.Port = itemClicked.Text
         My.Settings.Save()
 
