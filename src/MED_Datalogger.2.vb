@@ -319,14 +319,14 @@ Partial Public Class MED_Datalogger
             ' Files of the previously chosen tool are removed before the new tool's files are
             ' listed.
             ComboBox2.Items.Clear()
-            Dim Text = ComboBox1.Text
+            Dim toolName = ComboBox1.Text
 
             Dim conn As New SQLiteConnection("Data Source=medlog.sqlite;Version=3")
             conn.Open()
 
             Dim sqlQuery As String = "SELECT * FROM tools WHERE Tool= @tool"
             Dim command As New SQLiteCommand(sqlQuery, conn)
-            command.Parameters.AddWithValue("@tool", Text)
+            command.Parameters.AddWithValue("@tool", toolName)
             Dim reader As SQLiteDataReader
             reader = command.ExecuteReader()
 
@@ -381,14 +381,14 @@ Partial Public Class MED_Datalogger
             RichTextBox2.Text = ""
 
             RichTextBox2.Visible = True
-            Dim Text = ComboBox1.Text
-            Dim Text2 = ComboBox2.Text
+            Dim toolName = ComboBox1.Text
+            Dim fileName = ComboBox2.Text
             Dim conn As New SQLiteConnection("Data Source=medlog.sqlite;Version=3")
             conn.Open()
 
             Dim sqlQuery As String = "SELECT * FROM tools WHERE Tool= @tool"
             Dim command As New SQLiteCommand(sqlQuery, conn)
-            command.Parameters.AddWithValue("@tool", Text)
+            command.Parameters.AddWithValue("@tool", toolName)
             Dim reader As SQLiteDataReader
             reader = command.ExecuteReader()
 
@@ -402,7 +402,7 @@ Partial Public Class MED_Datalogger
 
             sqlQuery = "SELECT * FROM logs WHERE Name = @name AND TID = @tid"
             Dim command2 As New SQLiteCommand(sqlQuery, conn)
-            command2.Parameters.AddWithValue("@name", Text2)
+            command2.Parameters.AddWithValue("@name", fileName)
             command2.Parameters.AddWithValue("@tid", TID)
             Dim reader2 As SQLiteDataReader
             reader2 = command2.ExecuteReader()
@@ -420,7 +420,7 @@ Partial Public Class MED_Datalogger
 
             sqlQuery = "SELECT * FROM logs WHERE Name= @name AND TID = @tid"
             Dim command5 As New SQLiteCommand(sqlQuery, conn)
-            command5.Parameters.AddWithValue("@name", Text2)
+            command5.Parameters.AddWithValue("@name", fileName)
             command5.Parameters.AddWithValue("@tid", TID)
             Dim reader5 As SQLiteDataReader
             reader5 = command5.ExecuteReader()
@@ -463,23 +463,23 @@ Partial Public Class MED_Datalogger
             End If
 
             Dim command6 As New SQLiteCommand(sqlQuery, conn)
-            command6.Parameters.AddWithValue("@name", Text2)
+            command6.Parameters.AddWithValue("@name", fileName)
             command6.Parameters.AddWithValue("@tid", TID)
             command6.Parameters.AddWithValue("@lid", LID)
 
             'Variablen:'
             Dim da As SQLiteDataAdapter
-            Dim ds As DataTable
+            Dim table As DataTable
 
             da = New SQLiteDataAdapter(command6)
-            ds = New DataTable()
+            table = New DataTable()
 
             Try
                 TransparentDataGridView1.Visible = True
                 ' Fill runs inside the Try, so if the query fails the DataSource is not changed
                 ' and the error is shown.
-                da.Fill(ds)
-                TransparentDataGridView1.DataSource = ds
+                da.Fill(table)
+                TransparentDataGridView1.DataSource = table
             Catch ar As Exception
                 MsgBox(ar.Message)
             End Try

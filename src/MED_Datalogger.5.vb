@@ -219,17 +219,17 @@ Partial Public Class MED_Datalogger
         ' The final entry of the split list is never loaded. With three entries, only the first
         ' two are processed.
         While a < I - 1 And stopclick = False
-            Dim name As String
+            Dim recordCount As String
 
             mySerialPort.WriteLine("giveID")
             Thread.Sleep(20)
             mySerialPort.WriteLine(IDs(a))
             currentLog = IDs(a)
-            name = mySerialPort.ReadLine
+            recordCount = mySerialPort.ReadLine
 
             ' The reply to giveID is the log's record count. Records are fetched from currentID up
             ' to and including this number, and a non-numeric reply throws here.
-            vorhandeneSatze = name
+            vorhandeneSatze = recordCount
 
 
             Dim sqlrequest4 As String = "SELECT * FROM logs WHERE Name =@p0 AND TID =@p1"
@@ -324,25 +324,25 @@ Partial Public Class MED_Datalogger
             ' stopclick is checked before each record, so a stop takes effect between records and
             ' "Exit" is still sent afterwards.
             While currentID <= vorhandeneSatze And stopclick = False
-                Dim percent As Integer
+                Dim secondsLeft As Integer
                 Dim progress As String
                 Dim min As Integer
                 progress = currentID
-                percent = vorhandeneSatze - currentID
+                secondsLeft = vorhandeneSatze - currentID
                 ' Estimates 0.3 s per remaining record, rounded to whole seconds, e.g. 500 left
                 ' gives 150 s, shown as 2 min 30 s.
-                percent = percent * 0.3
+                secondsLeft = secondsLeft * 0.3
 
                 If DeutschToolStripMenuItem.Checked = True Then
 
-                    Me.Invoke(Sub() changeLabelText(Me.Label1, "Lade Datensätze. " & progress & "/" & name & " abgeschlossen" & ")"))
+                    Me.Invoke(Sub() changeLabelText(Me.Label1, "Lade Datensätze. " & progress & "/" & recordCount & " abgeschlossen" & ")"))
 
                     Me.Invoke(Sub() Label1.Visible = True)
                     Me.Invoke(Sub() Label1.Update())
                 End If
                 If EnglischToolStripMenuItem.Checked = True Then
 
-                    Me.Invoke(Sub() changeLabelText(Me.Label1, "Loading data. " & progress & "/" & name & " finished" & ")"))
+                    Me.Invoke(Sub() changeLabelText(Me.Label1, "Loading data. " & progress & "/" & recordCount & " finished" & ")"))
 
                     Me.Invoke(Sub() Label1.Visible = True)
                     Me.Invoke(Sub() Label1.Update())
@@ -352,22 +352,22 @@ Partial Public Class MED_Datalogger
                 min = 0
 
                 ' Splits the seconds into whole minutes and a remainder below 60.
-                While percent >= 60.0
+                While secondsLeft >= 60.0
 
                     min = min + 1
 
-                    percent = percent - 60.0
+                    secondsLeft = secondsLeft - 60.0
                 End While
 
                 If DeutschToolStripMenuItem.Checked = True Then
                     If min >= 1 Then
-                        Dim seconds As String = percent
+                        Dim seconds As String = secondsLeft
                         Dim minutes As String = min
                         Me.Invoke(Sub() changeLabelText(Me.Label4, "Fertig in: " & minutes & " Min und " & seconds & " Sek"))
                         Me.Invoke(Sub() Label4.Visible = True)
                         Me.Invoke(Sub() Label4.Update())
                     Else
-                        Dim seconds As String = percent
+                        Dim seconds As String = secondsLeft
                         Me.Invoke(Sub() changeLabelText(Me.Label4, "Fertig in: " & seconds & " Sek"))
 
                         Me.Invoke(Sub() Label4.Visible = True)
@@ -378,13 +378,13 @@ Partial Public Class MED_Datalogger
                 If EnglischToolStripMenuItem.Checked = True Then
 
                     If min >= 1 Then
-                        Dim seconds As String = percent
+                        Dim seconds As String = secondsLeft
                         Dim minutes As String = min
                         Me.Invoke(Sub() changeLabelText(Me.Label4, "Finished in: " & minutes & " Min und " & seconds & " Sec"))
                         Me.Invoke(Sub() Label4.Visible = True)
                         Me.Invoke(Sub() Label4.Update())
                     Else
-                        Dim seconds As String = percent
+                        Dim seconds As String = secondsLeft
                         Me.Invoke(Sub() changeLabelText(Me.Label4, "Finished in: " & seconds & " Sec"))
 
                         Me.Invoke(Sub() Label4.Visible = True)
@@ -572,8 +572,8 @@ Partial Public Class MED_Datalogger
 
     End Sub
 
-    Public Shared Sub changeLabelText(Label1 As Label, whateva As String)
-        Label1.Text = whateva
+    Public Shared Sub changeLabelText(label As Label, text As String)
+        label.Text = text
     End Sub
 
     ''' <summary>

@@ -9,7 +9,7 @@ Partial Public Class MED_Datalogger
     ''' Clears the grid and log selection, then loads the tool's description and fills ComboBox2
     ''' with the names of its logs.
     ''' </summary>
-    Private Sub RefreshBox(ByVal Name As String)
+    Private Sub RefreshBox(ByVal Toolname As String)
 
         'Daten neu aufbereiten
         ' Mono keeps the column scrolled to and paints it after unbinding: the first cell scrolls back.
@@ -21,7 +21,7 @@ Partial Public Class MED_Datalogger
 
         ComboBox2.Text = ""
         ComboBox2.Items.Clear()
-        ComboBox1.Text = Name
+        ComboBox1.Text = Toolname
         ' The relative file name is resolved against the process working directory, not the
         ' executable's folder.
         Dim sql_con As SQLite.SQLiteConnection
@@ -30,7 +30,7 @@ Partial Public Class MED_Datalogger
 
         Dim sql As String = "SELECT * FROM tools WHERE Tool= @tool" 'Suche in der Tabelle tools...
         Dim command As New SQLite.SQLiteCommand(sql, sql_con)
-        command.Parameters.AddWithValue("@tool", Name)
+        command.Parameters.AddWithValue("@tool", Toolname)
         Dim reader As SQLite.SQLiteDataReader = command.ExecuteReader()
         Dim id As String = Nothing
         ' If several rows share the tool name, the loop keeps the ID of the last one read. With no
@@ -74,22 +74,18 @@ Partial Public Class MED_Datalogger
     ''' </summary>
     Private Sub RefreshLog(ByVal Logname As String, ByVal Toolname As String)
 
-        Dim Name As String
         'Daten neu aufbereiten
 
-        Name = Toolname
-        ComboBox1.Text = Name
+        ComboBox1.Text = Toolname
 
-        Dim LogId As String
-        LogId = Logname
-        ComboBox2.Text = LogId
+        ComboBox2.Text = Logname
         Dim sql_con As SQLite.SQLiteConnection
         sql_con = New SQLite.SQLiteConnection("Data Source=medlog.sqlite;Version=3")
         sql_con.Open()
 
         Dim sql As String = "SELECT * FROM tools WHERE Tool= @tool" 'Suche in der Tabelle tools...
         Dim command As New SQLite.SQLiteCommand(sql, sql_con)
-        command.Parameters.AddWithValue("@tool", Name)
+        command.Parameters.AddWithValue("@tool", Toolname)
         Dim reader As SQLite.SQLiteDataReader = command.ExecuteReader()
         Dim id As String = Nothing
         While reader.Read() '...die wo der Toolname=Name entspricht...
@@ -99,7 +95,7 @@ Partial Public Class MED_Datalogger
 
         sql = "SELECT * FROM logs WHERE Name = @name AND TID = @tid"
         Dim command4 As New SQLite.SQLiteCommand(sql, sql_con)
-        command4.Parameters.AddWithValue("@name", LogId)
+        command4.Parameters.AddWithValue("@name", Logname)
         command4.Parameters.AddWithValue("@tid", id)
         Dim reader4 As SQLite.SQLiteDataReader = command4.ExecuteReader()
         RichTextBox2.Clear()
@@ -115,7 +111,7 @@ Partial Public Class MED_Datalogger
         'ORT
         sql = "SELECT * FROM logs WHERE Name= @name AND TID = @tid"
         Dim command2 As New SQLite.SQLiteCommand(sql, sql_con)
-        command2.Parameters.AddWithValue("@name", LogId)
+        command2.Parameters.AddWithValue("@name", Logname)
         command2.Parameters.AddWithValue("@tid", id)
         Dim reader2 As SQLite.SQLiteDataReader = command2.ExecuteReader()
 
@@ -165,16 +161,16 @@ Partial Public Class MED_Datalogger
         ' All three parameters are bound because the sql text may be any of the queries above. If
         ' the tool name starts with none of M, V, B or A, sql is still the logs query using @name
         ' and @tid.
-        SDA.SelectCommand.Parameters.AddWithValue("@name", LogId)
+        SDA.SelectCommand.Parameters.AddWithValue("@name", Logname)
         SDA.SelectCommand.Parameters.AddWithValue("@tid", id)
         SDA.SelectCommand.Parameters.AddWithValue("@lid", logid2)
-        Dim dbDataSet2 As New DataTable
+        Dim table As New DataTable
         Try
             ' If Fill throws, the grid stays visible and keeps whatever DataSource it already had,
             ' and the error is shown.
             TransparentDataGridView1.Visible = True
-            SDA.Fill(dbDataSet2)
-            TransparentDataGridView1.DataSource = dbDataSet2
+            SDA.Fill(table)
+            TransparentDataGridView1.DataSource = table
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -444,10 +440,10 @@ Partial Public Class MED_Datalogger
 
             ComboBox2.Text = ""
             ComboBox2.Items.Clear()
-            Dim Name = ComboBox1.Text
+            Dim toolName = ComboBox1.Text
             sql = "SELECT * FROM tools WHERE Tool= @tool" 'Suche in der Tabelle tools...
             Dim command8 As New SQLite.SQLiteCommand(sql, sql_con)
-            command8.Parameters.AddWithValue("@tool", Name)
+            command8.Parameters.AddWithValue("@tool", toolName)
             Dim reader8 As SQLite.SQLiteDataReader = command8.ExecuteReader()
             Dim id2 As String = Nothing
             While reader8.Read() '...die wo der Toolname=Name entspricht...

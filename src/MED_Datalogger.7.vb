@@ -19,7 +19,7 @@ Partial Public Class MED_Datalogger
         If Not BackgroundWorker1.IsBusy Then
 
             Label1.Visible = False
-            Dim thd As New FolderBrowserDialog
+            Dim fbd As New FolderBrowserDialog
             Dim delim As Char() = {"."}
             Dim filenr(100) As String
             Dim i As Integer = 0
@@ -36,7 +36,7 @@ Partial Public Class MED_Datalogger
             SpreadsheetInfo.SetLicense("YOUR-LICENSE-KEY")
             Dim ef As New ExcelFile
             Dim Worksheet1 As ExcelWorksheet = ef.Worksheets.Add("Log")
-            Dim untitled3 As New System.Data.DataTable
+            Dim table As New System.Data.DataTable
             Dim options As ExcelPrintOptions = Worksheet1.PrintOptions
             options.PrintGridlines = False
             options.PrintHeadings = False
@@ -52,10 +52,10 @@ Partial Public Class MED_Datalogger
             options.PaperType = PaperType.A4
 
             For Each column As DataGridViewColumn In TransparentDataGridView1.Columns
-                untitled3.Columns.Add(column.HeaderText, column.ValueType)
+                table.Columns.Add(column.HeaderText, column.ValueType)
             Next
             For Each row As DataGridViewRow In TransparentDataGridView1.Rows
-                untitled3.Rows.Add()
+                table.Rows.Add()
                 Dim link As String = ""
                 Dim lat As String = ""
                 For Each cell As DataGridViewCell In row.Cells
@@ -63,17 +63,17 @@ Partial Public Class MED_Datalogger
                     ' and link are already set when column 25 is reached.
                     If cell.ColumnIndex = 24 Or cell.ColumnIndex = 25 Then
                         If cell.ColumnIndex = 24 Then
-                            untitled3.Rows(untitled3.Rows.Count - 1)(cell.ColumnIndex) = cell.Value.ToString()
+                            table.Rows(table.Rows.Count - 1)(cell.ColumnIndex) = cell.Value.ToString()
                             lat = cell.Value.ToString
                             link = "http://www.google.com/maps/?q=" & cell.Value.ToString & ","
                         Else
-                            untitled3.Rows(untitled3.Rows.Count - 1)(cell.ColumnIndex) = cell.Value.ToString()
+                            table.Rows(table.Rows.Count - 1)(cell.ColumnIndex) = cell.Value.ToString()
                             link = link & cell.Value.ToString
 
                             ' InsertDataTable below writes the header at row 0, so data row n
-                            ' (untitled3.Rows.Count after the add) lands at sheet row n. The link
+                            ' (table.Rows.Count after the add) lands at sheet row n. The link
                             ' is placed on both columns of the pair in that row.
-                            Dim mycell As ExcelCell = Worksheet1.Cells(untitled3.Rows.Count, cell.ColumnIndex - 1)
+                            Dim mycell As ExcelCell = Worksheet1.Cells(table.Rows.Count, cell.ColumnIndex - 1)
 
                             ' A value whose first character is "N" gets no hyperlink on either
                             ' cell.
@@ -87,7 +87,7 @@ Partial Public Class MED_Datalogger
 
                             mycell = Nothing
 
-                            Dim mycell2 As ExcelCell = Worksheet1.Cells(untitled3.Rows.Count, cell.ColumnIndex)
+                            Dim mycell2 As ExcelCell = Worksheet1.Cells(table.Rows.Count, cell.ColumnIndex)
                             Console.WriteLine(lat)
                             If lat(0) = "N" Then
                             Else
@@ -100,7 +100,7 @@ Partial Public Class MED_Datalogger
 
                         End If
                     Else
-                        untitled3.Rows(untitled3.Rows.Count - 1)(cell.ColumnIndex) = cell.Value.ToString()
+                        table.Rows(table.Rows.Count - 1)(cell.ColumnIndex) = cell.Value.ToString()
                     End If
 
 
@@ -111,7 +111,7 @@ Partial Public Class MED_Datalogger
             ' Row 0 becomes the column header row once InsertDataTable runs, so long headers wrap.
             Worksheet1.Cells.GetSubrange("A1:Z1").Style.WrapText = True
 
-            Worksheet1.InsertDataTable(untitled3,
+            Worksheet1.InsertDataTable(table,
                     New InsertDataTableOptions() With
                         {
                             .ColumnHeaders = True,
@@ -225,9 +225,9 @@ Partial Public Class MED_Datalogger
             ' Cancelling leaves gefragt at 0, so nothing is saved and the next export asks again.
             ' In a batch, that means one prompt per remaining file until a folder is chosen.
             If gefragt = 0 Then
-                If thd.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If fbd.ShowDialog = Windows.Forms.DialogResult.OK Then
                     gefragt = 1
-                    path = thd.SelectedPath
+                    path = fbd.SelectedPath
 
                 Else
                     filename = path
