@@ -88,7 +88,7 @@ Partial Public Class MED_Datalogger
                             ' On later pages the -13 offset puts it above the top margin.
                             e.Graphics.DrawString("Geräte-Nr.: " & ComboBox1.Text & ", Dateiname: " & ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Top - e.Graphics.MeasureString("Geräte-Nr.: " & ComboBox1.Text & ", Dateiname: " & ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Height + 77)
                         Else
-                            e.Graphics.DrawString("Geräte-Nr.: " & ComboBox1.Text & ", Dateiname: " & ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Top - e.Graphics.MeasureString("Geräte-Nr.: " & ComboBox1.Text & ", Dateiname: " & ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Height + -13)
+                            e.Graphics.DrawString("Geräte-Nr.: " & ComboBox1.Text & ", Dateiname: " & ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Top - e.Graphics.MeasureString("Geräte-Nr.: " & ComboBox1.Text & ", Dateiname: " & ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Height - 13)
                         End If
 
                     End If
@@ -98,7 +98,7 @@ Partial Public Class MED_Datalogger
                             ' used.
                             e.Graphics.DrawString("Tool: " & ComboBox1.Text & ", File: " & ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Top - e.Graphics.MeasureString("Serial-No.: " & ComboBox1.Text & ", File: " & ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Height + 77)
                         Else
-                            e.Graphics.DrawString("Tool: " & ComboBox1.Text & ", File: " & ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Top - e.Graphics.MeasureString("Serial-No.: " & ComboBox1.Text & ", File: " & ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Height + -13)
+                            e.Graphics.DrawString("Tool: " & ComboBox1.Text & ", File: " & ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Top - e.Graphics.MeasureString("Serial-No.: " & ComboBox1.Text & ", File: " & ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Height - 13)
                         End If
 
                     End If
@@ -109,21 +109,21 @@ Partial Public Class MED_Datalogger
                         If bFirstPage Then
                             ' Right-aligned: the measured width of the date is subtracted from the
                             ' printable width.
-                            e.Graphics.DrawString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left + (e.MarginBounds.Width - e.Graphics.MeasureString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Width), e.MarginBounds.Top - e.Graphics.MeasureString(ComboBox2.Text, New System.Drawing.Font(New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), FontStyle.Bold), e.MarginBounds.Width).Height + 77)
+                            e.Graphics.DrawString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left + (e.MarginBounds.Width - e.Graphics.MeasureString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Width), e.MarginBounds.Top - e.Graphics.MeasureString(ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Height + 77)
                             ' The page number is drawn at MarginBounds.Bottom, inside the bottom
                             ' margin.
                             e.Graphics.DrawString("Seite " & iPage.ToString, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
                         Else
-                            e.Graphics.DrawString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left + (e.MarginBounds.Width - e.Graphics.MeasureString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Width), e.MarginBounds.Top - e.Graphics.MeasureString(ComboBox2.Text, New System.Drawing.Font(New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), FontStyle.Bold), e.MarginBounds.Width).Height + -13)
+                            e.Graphics.DrawString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left + (e.MarginBounds.Width - e.Graphics.MeasureString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Width), e.MarginBounds.Top - e.Graphics.MeasureString(ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Height - 13)
                             e.Graphics.DrawString("Seite " & iPage.ToString, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
                         End If
                     End If
                     If EnglischToolStripMenuItem.Checked Then
                         If bFirstPage Then
-                            e.Graphics.DrawString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left + (e.MarginBounds.Width - e.Graphics.MeasureString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Width), e.MarginBounds.Top - e.Graphics.MeasureString(ComboBox2.Text, New System.Drawing.Font(New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), FontStyle.Bold), e.MarginBounds.Width).Height + 77)
+                            e.Graphics.DrawString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left + (e.MarginBounds.Width - e.Graphics.MeasureString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Width), e.MarginBounds.Top - e.Graphics.MeasureString(ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Height + 77)
                             e.Graphics.DrawString("Page " & iPage.ToString, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
                         Else
-                            e.Graphics.DrawString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left + (e.MarginBounds.Width - e.Graphics.MeasureString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Width), e.MarginBounds.Top - e.Graphics.MeasureString(ComboBox2.Text, New System.Drawing.Font(New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), FontStyle.Bold), e.MarginBounds.Width).Height + -13)
+                            e.Graphics.DrawString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left + (e.MarginBounds.Width - e.Graphics.MeasureString(szNow, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Width), e.MarginBounds.Top - e.Graphics.MeasureString(ComboBox2.Text, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), e.MarginBounds.Width).Height - 13)
                             e.Graphics.DrawString("Page " & iPage.ToString, New System.Drawing.Font(TransparentDataGridView1.Font, FontStyle.Bold), Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
 
                         End If
@@ -153,10 +153,9 @@ Partial Public Class MED_Datalogger
                 ' Draw Columns
                 For Each oCell As DataGridViewCell In oRow.Cells
                     If Not oCell.ColumnIndex = 20 And Not oCell.ColumnIndex = 21 And Not oCell.ColumnIndex = 22 And Not oCell.ColumnIndex = 23 Then
-                        ' Integer.Parse turns iRow into text and back. A nonzero Mod 2 counts as
-                        ' True, so odd rows are shaded. The fill comes before the text and border
-                        ' so it stays underneath.
-                        If Integer.Parse(iRow) Mod 2 Then
+                        ' A nonzero Mod 2 counts as True, so odd rows are shaded. The fill comes
+                        ' before the text and border so it stays underneath.
+                        If iRow Mod 2 Then
                             e.Graphics.FillRectangle(New SolidBrush(Drawing.Color.LightGray), New Rectangle(CType(arrColumnLefts(iCount), Integer), iTopMargin, CType(arrColumnWidths(iCount), Integer), iCellHeight))
                         End If
                         ' A cell whose Value is Nothing prints empty.

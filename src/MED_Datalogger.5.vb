@@ -193,14 +193,11 @@ Partial Public Class MED_Datalogger
         End While
         Console.WriteLine(receivedID)
 
-        Dim IDtemp = receivedID
-
         ' Room for 101 log names. A longer list throws while filling the array.
         ReDim IDs(100)
 
         I = 0
-        Dim IDTempToSplit = IDtemp.Split(",")
-        For Each id In IDTempToSplit
+        For Each id In receivedID.Split(",")
 
 
             IDs(I) = id
@@ -426,8 +423,7 @@ Partial Public Class MED_Datalogger
                 Dim i3 As Integer
                 i3 = 0
                 ' Record fields are separated by both "/" and ",".
-                Dim IDtempToSplit2 = receivedID.Split("/"c, ","c)
-                For Each id In IDtempToSplit2
+                For Each id In receivedID.Split("/"c, ","c)
 
 
                     IDArr(i3) = id

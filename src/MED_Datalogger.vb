@@ -12,7 +12,7 @@ Partial Public Class MED_Datalogger
     ''' One port object serves the whole form. Picking another port renames this instance instead of
     ''' creating a new one.
     ''' </summary>
-    Dim mySerialPort As new SerialPort
+    Dim mySerialPort As New SerialPort
     Dim currentID As Integer    'wird benötigt um die Lognummer der angeschlossenen Daten zu speichern, bevor diese der Datenbank hinzugefügt werden konnte 
     Dim vorhandeneSatze As Integer 'Anzahl der "Messdatenpaare" welche noch keine zugewiesene Lognummer erhalten haben, da sie noch nicht der Datenbank hinzugefügt wurden.
     Dim printDialog As New PrintDialog()
