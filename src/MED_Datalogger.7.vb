@@ -302,7 +302,7 @@ Partial Public Class MED_Datalogger
             openFileDialog1.Filter = ".bin|*.bin"
             If openFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
-                folderPath = openFileDialog1.FileName
+                updateFile = openFileDialog1.FileName
 
                 BackgroundWorker2.WorkerSupportsCancellation = True
 
@@ -370,11 +370,11 @@ Partial Public Class MED_Datalogger
             st = mySerialPort.ReadLine
         End While
 
-        Dim udfile As BinaryReader = New BinaryReader(File.OpenRead(folderPath))
-        Dim files As Integer
+        Dim udfile As BinaryReader = New BinaryReader(File.OpenRead(updateFile))
+        Dim fileSize As Integer
         ' CInt throws OverflowException for files longer than Int32.MaxValue bytes.
-        files = CInt(New FileInfo(folderPath).Length)
-        Dim filesread As Integer = 0
+        fileSize = CInt(New FileInfo(updateFile).Length)
+        Dim bytesRead As Integer = 0
 
 
         mySerialPort.WriteLine("Update")
@@ -385,7 +385,7 @@ Partial Public Class MED_Datalogger
         Thread.Sleep(100)
         ' The byte count is sent first, as text, so the device knows when the last chunk has
         ' arrived. For example, a 70000-byte file is announced as "70000".
-        mySerialPort.WriteLine(files)
+        mySerialPort.WriteLine(fileSize)
         st = ""
         While st <> "Ok"
             st = mySerialPort.ReadLine
@@ -398,15 +398,15 @@ Partial Public Class MED_Datalogger
 
         ' Chunks hold at most 512 bytes. A 1300-byte file goes as 512, 512 and 276, and each chunk
         ' must be acknowledged with "Ok" before the next is read.
-        While filesread < files
+        While bytesRead < fileSize
             Dim data(512) As Byte
             tempcount = 0
-            While tempcount < 512 And filesread < files
+            While tempcount < 512 And bytesRead < fileSize
 
 
                 data(tempcount) = udfile.ReadByte()
                 tempcount = tempcount + 1
-                filesread = filesread + 1
+                bytesRead = bytesRead + 1
 
             End While
 
@@ -422,11 +422,11 @@ Partial Public Class MED_Datalogger
             End While
             If DeutschToolStripMenuItem.Checked Then
                 Me.Invoke(Sub()
-                              Label4.Text = "Transferiert: " & filesread & "/" & files
+                              Label4.Text = "Transferiert: " & bytesRead & "/" & fileSize
                           End Sub)
             Else
                 Me.Invoke(Sub()
-                              Label4.Text = "Transferred: " & filesread & "/" & files
+                              Label4.Text = "Transferred: " & bytesRead & "/" & fileSize
                           End Sub)
 
             End If

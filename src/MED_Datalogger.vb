@@ -34,7 +34,7 @@ Partial Public Class MED_Datalogger
     Dim tryNextID As Integer    'Kann in der Zukunft noch verwendet werden um als Backup tryNextID fortlaufend zu nummerieren wenn die Lognummer bereits vorhanden ist. 
     Public all As Integer = 0   'gibt an ob eine Datei zum Speichern ist. Wird benötigt um zu erkennen, ob weitere Mesdatenpaare zum Speichern vorhanden sind
     Private openFileDialog1 As New OpenFileDialog()
-    Dim folderPath As String
+    Dim updateFile As String
 
     'Wird vom Windows Form-Designer benötigt.
     Private components As System.ComponentModel.IContainer
