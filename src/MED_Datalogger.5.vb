@@ -627,8 +627,8 @@ Partial Public Class MED_Datalogger
         Next
 
         Try
-            ' Without any port this throws, and the saved selection and port are left unchanged.
-            itemClicked = Me.PortWählenToolStripMenuItem.DropDownItems(0)
+            ' Without any port, or with fewer ports than the saved index, this throws, and the saved
+            ' selection and port are left unchanged.
             itemClicked = Me.PortWählenToolStripMenuItem.DropDownItems(My.Settings.Com)
             itemClicked.CheckState = CheckState.Checked
             ' The port name is taken from My.Settings.Port, not from the item checked above.
